@@ -2,19 +2,8 @@ Imports System.Runtime.Serialization
 Imports RenleTro
 Imports RenleTro.GS1
 
-<Serializable>
 <DebuggerDisplay("{ToString(),nq}")>
-<DataContract>
-Public Class CoreAuthResponse
-	Inherits CoreMessage
-
-	Public Sub New()
-
-	End Sub
-	Public Sub New(ByVal ErrCode As ErrorCode, ErrMsg As String)
-		MyBase.New(ErrCode, ErrMsg)
-
-	End Sub
+Partial Public Class CoreAuthResponse
 
 	''' <summary>
 	''' Error fields keep the base defaults here.
@@ -33,11 +22,6 @@ Public Class CoreAuthResponse
 		End If
 	End Function
 
-	''' <summary>
-	''' IsRequired means deserialization fails when AuthToken is absent, error responses included.
-	''' Order puts AuthToken before StationName.
-	''' </summary>
-	<DataMember(IsRequired:=True, Order:=0)> Public AuthToken As String
 	<DataMember(Order:=1)> Public StationName As String
 
 End Class

@@ -7,7 +7,7 @@ Imports System.Runtime.Serialization
 ''' </summary>
 <DataContract()> _
 <Serializable()> _
-Public Class CoreAuthResponse : Inherits CoreResponse
+Partial Public Class CoreAuthResponse : Inherits CoreResponse
     <DataMember(IsRequired:=True)> Public StationNumber As String
 
     Public Sub New()

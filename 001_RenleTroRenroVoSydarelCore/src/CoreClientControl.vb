@@ -72,6 +72,20 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
         MyBase.New()
     End Sub
 
+    ''' <summary>
+    ''' Starts signed out; Restart sets m_AuthEvent, so the worker builds the client on its first pass.
+    ''' </summary>
+    Public Sub New(EndPointName As String, ActivationKey As String, SoftwareVersion As String)
+        MyBase.New()
+        m_AuthEvent = New ManualResetEvent(False)
+        m_StatusEvent = New ManualResetEvent(False)
+        m_StateEvent = New ManualResetEvent(False)
+        m_StnStatus = New StationStatus()
+        m_AK = New ActivationToken With {.SoftwareVersion = SoftwareVersion}
+        m_AuthRsp = New CoreAuthResponse(ErrorCode.NotAuthorized, "Not Connected to Core")
+        Restart(EndPointName, ActivationKey)
+    End Sub
+
     Public ReadOnly Property IsConnected() As Boolean
         Get
             ' Needs an open channel and an authentication reply without error. An open channel

@@ -7,19 +7,9 @@ Imports RenleTro.GS1
 ''' Success = Registration succeded
 ''' Error= Registraion Failed
 ''' </summary>
-<Serializable>
-<DataContract>
 <CLSCompliant(False)>
 <DebuggerDisplay("{ToString(),nq}")>
-Public Class CoreResponse
-	Inherits CoreMessage
-	Public Sub New()
-
-	End Sub
-	Public Sub New(ByVal ErrCode As ErrorCode, ErrMsg As String)
-		MyBase.New(ErrCode, ErrMsg)
-
-	End Sub
+Partial Public Class CoreResponse
 	''' <summary>
 	''' DebuggerDisplay shows this text. nq drops the surrounding quotes.
 	''' </summary>

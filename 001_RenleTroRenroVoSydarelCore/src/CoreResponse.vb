@@ -6,7 +6,7 @@ Imports System.Runtime.Serialization
 ''' </summary>
 <DataContract()> _
 <Serializable()> _
-Public Class CoreResponse : Inherits CoreMessage
+Partial Public Class CoreResponse : Inherits CoreMessage
     <DataMember(IsRequired:=True)> Public AuthToken As String
 
     Public Sub New()

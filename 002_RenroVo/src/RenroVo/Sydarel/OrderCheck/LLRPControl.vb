@@ -162,11 +162,11 @@ Public Class LLRPControl
         Public AntennaId As Integer
         Public TagDataList As List(Of EPCMemory)
         Public DurationTime_ms As UInteger = 1000
-        Protected mReadCompleteEvent As Threading.ManualResetEvent
+        Protected mReadCompleteEvent As System.Threading.ManualResetEvent
         Public Sub New(ByVal DurationTime_ms As UInteger)
             Me.DurationTime_ms = DurationTime_ms
             TagDataList = New List(Of EPCMemory)
-            mReadCompleteEvent = New Threading.ManualResetEvent(False)
+            mReadCompleteEvent = New System.Threading.ManualResetEvent(False)
         End Sub
         Public ReadOnly Property IsComplete As Boolean
             Get
@@ -175,7 +175,7 @@ Public Class LLRPControl
                 Return mReadCompleteEvent.WaitOne(0)
             End Get
         End Property
-        Public ReadOnly Property WaitHandle As Threading.WaitHandle
+        Public ReadOnly Property WaitHandle As System.Threading.WaitHandle
             Get
                 Return mReadCompleteEvent
             End Get
@@ -286,7 +286,7 @@ Public Class LLRPControl
     Protected mConfig As RFIDMode
     Protected mInventorySeenList As List(Of String)
 
-    Protected mReadDisabled As Threading.AutoResetEvent
+    Protected mReadDisabled As System.Threading.AutoResetEvent
     Protected mReadEnabled As Boolean
     Protected Const ThreadSleep As Integer = 250
 
@@ -474,7 +474,7 @@ Public Class LLRPControl
         ' The handle order fixes the WaitAny results handled below: 0 is shutdown, 1 is the
         ' command queue, 2 is the tag queue. Reordering this array means renumbering the Select
         ' Case.
-        Dim h() As Threading.WaitHandle = {ShutdownEvent, mCommandQueue.WaitDequeue, mTagEventQueue.WaitDequeue}
+        Dim h() As System.Threading.WaitHandle = {ShutdownEvent, mCommandQueue.WaitDequeue, mTagEventQueue.WaitDequeue}
         Dim done As Boolean = False
         Dim TimeoutID As Integer = -1
         Dim k As Integer = 0
@@ -520,7 +520,7 @@ Public Class LLRPControl
                         HandleTagReport(mTagEventQueue.Dequeue())
                         k += 1
                     Loop
-                    TimeoutID = Threading.WaitHandle.WaitAny(h, mWakeupInterval, False)
+                    TimeoutID = System.Threading.WaitHandle.WaitAny(h, mWakeupInterval, False)
                     Select Case TimeoutID
                         Case 0 'shutdown event
                             'This will exit the loop
@@ -530,7 +530,7 @@ Public Class LLRPControl
                         ' Only a full mWakeupInterval with no activity leads to the
                         ' GetSupportedVersion probe, and a failed probe faults and drops the
                         ' connection so the next pass reconnects.
-                        Case Threading.WaitHandle.WaitTimeout
+                        Case System.Threading.WaitHandle.WaitTimeout
                             'Otherwise do a periodic check of connection
                             If Not (mLLRPComm.GetSupportedVersion(0, 0)) Then
                                 ChangeState(CtrlState.Faulted)
@@ -681,7 +681,7 @@ Public Class LLRPControl
         ' shutdown poll, sets the retry rate.
         If Not (IsConnected) Then
             ChangeState(CtrlState.Faulted)
-            Threading.Thread.Sleep(1000)
+            System.Threading.Thread.Sleep(1000)
             Return
         End If
         If (InitDevice()) Then
