@@ -803,7 +803,7 @@ Public Class frmMain
 
             ' create a tagobservation object
             Dim obs As New TagObservation(DateTime.Now, t.EPCTag, t.SerializedTIDString, "", 1, t.Antenna,
-                                                      CurrentOrder.OrderNumber, GTIN, TagObservation.ObservationType.Events)
+                                                      CurrentOrder.OrderNumber, GTIN, TagObservation.ObservationType.Visibility)
             Dim GTINstr As String = Nothing
             Dim result As Integer = CurrentPalletGroup.AddTag(obs, GTINstr)
             ' Result 0 updates the invalid count and result 1 updates the item rows. -1 and -2
