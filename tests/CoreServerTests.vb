@@ -1,0 +1,104 @@
+Imports System.ServiceModel
+
+''' <summary>
+''' Hosts the Core stand-in on the test endpoint's port and signs one station in, as frmMain does.
+''' </summary>
+Public Class CoreServerFixture
+    Implements IDisposable
+
+    Public Const StationKey As String = "37017090123.(MAC48:001625123456)"
+    Public ReadOnly Host As ServiceHost
+    Public ReadOnly Station As CoreClientControl
+
+    Public Sub New()
+        Host = CoreServer.CoreService.CreateHost(New CoreServer.CoreService("CoreData.xml"), "net.tcp://localhost:8533/RenroVo/Core")
+        Host.Open()
+        Station = New CoreClientControl("netTcp_Core", StationKey, "1.0")
+        Station.Start()
+        WaitFor(Function() Station.IsConnected)
+    End Sub
+
+    Public Shared Sub WaitFor(Condition As Func(Of Boolean))
+        Dim sw = Stopwatch.StartNew()
+        Do Until Condition() OrElse sw.Elapsed.TotalSeconds > 20
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Station.Shutdown()
+        Host.Close()
+    End Sub
+End Class
+
+<CollectionDefinition("Core server")>
+Public Class CoreServerCollection
+    Implements ICollectionFixture(Of CoreServerFixture)
+End Class
+
+<Collection("Core server")>
+Public Class CoreServerTests
+    Private ReadOnly Fx As CoreServerFixture
+
+    Public Sub New(Fx As CoreServerFixture)
+        Me.Fx = Fx
+    End Sub
+
+    <Fact>
+    Public Sub Station_SignsIn_AndAnUnknownKeyIsRefused()
+        Assert.True(Fx.Station.IsConnected)
+        Dim stranger As New CoreClientControl("netTcp_Core", "no such reader", "1.0")
+        stranger.Start()
+        Try
+            CoreServerFixture.WaitFor(Function() stranger.LastErrorCode <> ErrorCode.Success)
+            Assert.Equal(ErrorCode.InstallationNotActivated, stranger.LastErrorCode)
+            Assert.False(stranger.IsConnected)
+        Finally
+            stranger.Shutdown()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Pallet_LookedUp_Logged_Queried_AndDeleted()
+        Const Pallet As String = "00374470000000000002"
+        Dim exists As OrderExistsResponse = Nothing
+        Assert.True(Fx.Station.Order_Exists(CDec(Pallet), exists))
+        Assert.False(exists.OrderExists)
+
+        Dim order As CoreOrderResponse = Nothing
+        Assert.True(Fx.Station.GetOrderInformation(Pallet, order))
+        Assert.Equal(3, order.RFID_Count)
+        Dim pg As New PalletGroup(order.Order)
+        Dim item As String = Nothing
+        Assert.Equal(1, pg.AddTag(New TagObservation(DateTime.Now, "303400C0E461A8C000000001", "E2801105200074CF0B2F0101", "", 1, 1, "", "", TagObservation.ObservationType.Visibility), item))
+
+        Dim galaxy As New GalaxyOrder With {.CustOrderNumber = CDec(order.Order.OrderNumber), .PickListNumber = order.Order.PickListNumber}
+        galaxy.ItemList.AddRange(pg.PalletLineItems.Values)
+        Dim logged As CoreResponse = Nothing
+        Assert.True(Fx.Station.LogOrderFulfillment(galaxy, logged))
+        Assert.False(logged.IsError)
+        Assert.True(Fx.Station.Order_Exists(CDec(Pallet), exists))
+        Assert.True(exists.OrderExists)
+
+        Dim info As TagInfoResponse = Nothing
+        Assert.True(Fx.Station.GetTagInfoByTID("E2801105200074CF0B2F0101", info))
+        Dim row = Assert.Single(info.TagList)
+        Assert.Equal(item, row.ItemNumber)
+        Assert.Equal("Station 1", row.StationName)
+
+        Dim deleted As OrderDeletedResponse = Nothing
+        Assert.True(Fx.Station.Order_Deleted(CDec(Pallet), deleted))
+        Assert.True(deleted.OrderDeleted)
+        Fx.Station.Order_Exists(CDec(Pallet), exists)
+        Assert.False(exists.OrderExists)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownPallet_AnswersContainerDoesNotExist()
+        Dim order As CoreOrderResponse = Nothing
+        Assert.False(Fx.Station.GetOrderInformation("00374479999999999999", order))
+        Assert.Equal(ErrorCode.ContainerDoesNotExist, order.ErrCode)
+        Assert.NotEmpty(order.ErrMsg)
+    End Sub
+
+End Class
