@@ -366,7 +366,7 @@ Partial Class frmMain
         Me.QtyOrdered.Name = "QtyOrdered"
         Me.QtyOrdered.ReadOnly = True
         Me.QtyOrdered.Visible = False
-        Me.QtyOrdered.Width = 125
+        Me.QtyOrdered.Width = 140
         '
         'colQuantityScannedDGV
         '
