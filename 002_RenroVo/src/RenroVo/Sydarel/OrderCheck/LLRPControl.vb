@@ -289,6 +289,20 @@ Public Class LLRPControl
     Protected mReadDisabled As System.Threading.AutoResetEvent
     Protected mReadEnabled As Boolean
     Protected Const ThreadSleep As Integer = 250
+    Public Sub New(ByVal IPAddress As String)
+        mIPAddress = IPAddress
+        mCommandQueue = New RenleTro.Utility.BlockingQueue(Of CtrlEvent)(100)
+        mTagEventQueue = New RenleTro.Utility.BlockingQueue(Of List(Of RFID.EPCglobal.LLRP.TagReportData))(1000)
+        mTxPowerList = New RFID.EPCglobal.LLRP.TransmitPowerTable()
+        mRxSensitivityList = New RFID.EPCglobal.LLRP.ReceiveSensitivityTable()
+        mAntennaConfig = New SortedList(Of Integer, AntennaControl)()
+        mConfig = New RFIDMode()
+        mRdrCap = New ReaderCapabilities()
+        mReadDisabled = New System.Threading.AutoResetEvent(False)
+        mWakeupInterval = DEFAULT_WAKEUP_INTERVAL_MS
+        mCurState = CtrlState.Initializing
+        mPrevState = CtrlState.Initializing
+    End Sub
 
     Public Property IPAddress As String
         Get
