@@ -73,7 +73,9 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     End Sub
 
     ''' <summary>
-    ''' Starts signed out; Restart sets m_AuthEvent, so the worker builds the client on its first pass.
+    ''' Starts signed out with its client built, so the worker signs in on its first pass. (A rebuild
+    ''' through m_AuthEvent would first report a disconnect, and frmMain answers that with a new
+    ''' instance.)
     ''' </summary>
     Public Sub New(EndPointName As String, ActivationKey As String, SoftwareVersion As String)
         MyBase.New()
@@ -81,9 +83,10 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
         m_StatusEvent = New ManualResetEvent(False)
         m_StateEvent = New ManualResetEvent(False)
         m_StnStatus = New StationStatus()
-        m_AK = New ActivationToken With {.SoftwareVersion = SoftwareVersion}
         m_AuthRsp = New CoreAuthResponse(ErrorCode.NotAuthorized, "Not Connected to Core")
-        Restart(EndPointName, ActivationKey)
+        m_EndPointName = EndPointName
+        m_AK = New ActivationToken With {.Key = FQA_EncodeString(ActivationKey), .SoftwareVersion = SoftwareVersion}
+        m_CoreClient = New CoreClient(EndPointName)
     End Sub
 
     Public ReadOnly Property IsConnected() As Boolean
