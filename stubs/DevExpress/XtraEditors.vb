@@ -17,6 +17,14 @@ Namespace DevExpress.XtraEditors
             IconOptions = New FormIconOptions(Me)
             AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me)
         End Sub
+
+        ''' <summary>
+        ''' A maximized form covers the screen itself, as no window manager may be there to do it.
+        ''' </summary>
+        Protected Overrides Sub OnLoad(e As EventArgs)
+            MyBase.OnLoad(e)
+            If WindowState = FormWindowState.Maximized Then Bounds = Screen.FromControl(Me).Bounds
+        End Sub
     End Class
 
     ''' <summary>The form's icon; setting it sets the window icon.</summary>
