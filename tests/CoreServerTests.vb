@@ -1,46 +1,8 @@
-Imports System.ServiceModel
-
-''' <summary>
-''' Hosts the Core stand-in on the test endpoint's port and signs one station in, as frmMain does.
-''' </summary>
-Public Class CoreServerFixture
-    Implements IDisposable
-
-    Public Const StationKey As String = "37017090123.(MAC48:001625123456)"
-    Public ReadOnly Host As ServiceHost
-    Public ReadOnly Station As CoreClientControl
-
-    Public Sub New()
-        Host = CoreServer.CoreService.CreateHost(New CoreServer.CoreService("CoreData.xml"), "net.tcp://localhost:8533/RenroVo/Core")
-        Host.Open()
-        Station = New CoreClientControl("netTcp_Core", StationKey, "1.0")
-        Station.Start()
-        WaitFor(Function() Station.IsConnected)
-    End Sub
-
-    Public Shared Sub WaitFor(Condition As Func(Of Boolean))
-        Dim sw = Stopwatch.StartNew()
-        Do Until Condition() OrElse sw.Elapsed.TotalSeconds > 20
-            Threading.Thread.Sleep(100)
-        Loop
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Station.Shutdown()
-        Host.Close()
-    End Sub
-End Class
-
-<CollectionDefinition("Core server")>
-Public Class CoreServerCollection
-    Implements ICollectionFixture(Of CoreServerFixture)
-End Class
-
-<Collection("Core server")>
+<Collection("Stand-ins")>
 Public Class CoreServerTests
-    Private ReadOnly Fx As CoreServerFixture
+    Private ReadOnly Fx As StandIns
 
-    Public Sub New(Fx As CoreServerFixture)
+    Public Sub New(Fx As StandIns)
         Me.Fx = Fx
     End Sub
 
@@ -50,7 +12,7 @@ Public Class CoreServerTests
         Dim stranger As New CoreClientControl("netTcp_Core", "no such reader", "1.0")
         stranger.Start()
         Try
-            CoreServerFixture.WaitFor(Function() stranger.LastErrorCode <> ErrorCode.Success)
+            StandIns.WaitFor(Function() stranger.LastErrorCode <> ErrorCode.Success)
             Assert.Equal(ErrorCode.InstallationNotActivated, stranger.LastErrorCode)
             Assert.False(stranger.IsConnected)
         Finally
