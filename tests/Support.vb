@@ -151,8 +151,8 @@ Public NotInheritable Class UI
     Public Shared Sub Answer(Result As DialogResult)
         Dim b As Button = Nothing
         Assert.True(WaitFor(Function()
-                                b = Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) f.Controls.OfType(Of Button)()).
-                                    FirstOrDefault(Function(x) x.DialogResult = Result AndAlso x.FindForm().Modal)
+                                b = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).SelectMany(Function(f) f.Controls.OfType(Of Button)()).
+                                    FirstOrDefault(Function(x) x.DialogResult = Result OrElse x.Text = Result.ToString())
                                 Return b IsNot Nothing
                             End Function), "no message box answering " & Result.ToString())
         Run(Sub() b.PerformClick())

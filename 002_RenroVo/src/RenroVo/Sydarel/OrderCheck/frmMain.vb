@@ -516,11 +516,12 @@ Public Class frmMain
                                                MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                                     ' DeleteContainerData shows its own error and re-enables the
                                     ' scanner on failure, so this path only needs to stop. On
-                                    ' success, processing falls through to the order request
-                                    ' below.
+                                    ' success, the scanner is enabled again and processing falls
+                                    ' through to the order request below.
                                     If Not DeleteContainerData(ContainerID) Then
                                         Exit Sub
                                     End If
+                                    EnableTheBarcodeScanner()
                                 Else
                                     txtBarcode.Focus()
                                     txtBarcode.SelectAll()
