@@ -190,6 +190,8 @@ Public Class StationTests
 
     <Fact>
     Public Sub ScannedBarcodes_AreRepeatedOnTheSerialPort()
+        File.Delete("/tmp/renrovo-repeater")
+        File.Delete("/tmp/renrovo-peer")
         Using socat = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=/tmp/renrovo-repeater pty,raw,echo=0,link=/tmp/renrovo-peer") With {.UseShellExecute = False})
             Assert.True(StandIns.WaitFor(Function() File.Exists("/tmp/renrovo-peer")))
             Using peer = Process.Start(New ProcessStartInfo("cat", "/tmp/renrovo-peer") With {.UseShellExecute = False, .RedirectStandardOutput = True})
@@ -204,11 +206,13 @@ Public Class StationTests
                     UI.Answer(DialogResult.OK) ' not a pallet ID
                 Finally
                     StationApp.Configuration.BarcodeRepeaterEnabled = False
-                    peer.Kill()
+                    If Not peer.HasExited Then peer.Kill()
                 End Try
             End Using
-            socat.Kill()
+            If Not socat.HasExited Then socat.Kill()
         End Using
+        File.Delete("/tmp/renrovo-repeater")
+        File.Delete("/tmp/renrovo-peer")
     End Sub
 
     <Fact>
@@ -248,6 +252,8 @@ Public Class StationTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Scanner IsNot Nothing Then Scanner.Close()
         If Station IsNot Nothing Then
+            ' A box left open by a failed test is closed first.
+            UI.Run(Sub() Application.OpenForms.Cast(Of Form)().Where(Function(d) d.Modal).ToList().ForEach(Sub(d) d.DialogResult = DialogResult.Cancel))
             UI.Run(Sub()
                        Station.Close()
                        Station.Dispose()
