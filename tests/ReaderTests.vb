@@ -1,5 +1,3 @@
-Imports System.Collections.Concurrent
-
 ''' <summary>
 ''' LLRPControl against the reader stand-in, as frmMain drives it.
 ''' </summary>

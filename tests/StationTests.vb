@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Net.Sockets
-
 ''' <summary>
 ''' The station program's main window, as an operator uses it, against the stand-ins.
 ''' </summary>

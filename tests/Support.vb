@@ -1,7 +1,3 @@
-Imports System.Net.Sockets
-Imports System.ServiceModel
-Imports System.Threading
-
 ' The stand-ins listen on fixed ports, so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

@@ -1,5 +1,3 @@
-Imports System.Runtime.Serialization
-
 ''' <summary>
 ''' What a station signs in with: Key is the Base64 of the reader's activation key.
 ''' </summary>

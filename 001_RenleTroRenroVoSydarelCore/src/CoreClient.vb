@@ -1,5 +1,3 @@
-Imports System.ServiceModel
-
 ''' <summary>
 ''' WCF client of the Core server, built from a named endpoint in the configuration file. Every
 ''' member forwards straight to the channel; a call on a faulted channel throws.

@@ -1,5 +1,3 @@
-Imports System.ServiceModel
-
 ''' <summary>
 ''' The Core server's service contract. Every call but AuthenticateStation carries the token that
 ''' AuthenticateStation handed out.
