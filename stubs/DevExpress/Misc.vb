@@ -173,8 +173,8 @@ Namespace DevExpress.XtraWaitForm
 
         Private ReadOnly mTimer As New Timer With {.Interval = 100}
         Private mAngle As Integer
-        Private mCaption As String = "Please Wait"
-        Private mDescription As String = "Loading ..."
+        Private Const mCaption As String = "Please Wait"
+        Private Const mDescription As String = "Loading ..."
         Private mShowDescription As Boolean = True
         Public ReadOnly Property Appearance As New Utils.AppearanceObject
         Public ReadOnly Property AppearanceCaption As New Utils.AppearanceObject
@@ -194,24 +194,6 @@ Namespace DevExpress.XtraWaitForm
                                         Invalidate()
                                     End Sub
         End Sub
-
-        Public Property Caption As String
-            Get
-                Return mCaption
-            End Get
-            Set(value As String)
-                mCaption = value : Invalidate()
-            End Set
-        End Property
-
-        Public Property Description As String
-            Get
-                Return mDescription
-            End Get
-            Set(value As String)
-                mDescription = value : Invalidate()
-            End Set
-        End Property
 
         Public Property ShowDescription As Boolean
             Get

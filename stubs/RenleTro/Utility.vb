@@ -55,6 +55,7 @@ Namespace RenleTro.Utility
                 Loop
                 mItems.Enqueue(Item)
                 mNotEmpty.Set()
+                Monitor.PulseAll(mItems)
             End SyncLock
             Return True
         End Function
@@ -65,12 +66,7 @@ Namespace RenleTro.Utility
         Public Function Dequeue() As T
             SyncLock mItems
                 Do While mItems.Count = 0
-                    Monitor.Exit(mItems)
-                    Try
-                        mNotEmpty.WaitOne()
-                    Finally
-                        Monitor.Enter(mItems)
-                    End Try
+                    Monitor.Wait(mItems)
                 Loop
                 Dim item As T = mItems.Dequeue()
                 If mItems.Count = 0 Then mNotEmpty.Reset()

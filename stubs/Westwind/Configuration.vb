@@ -37,13 +37,9 @@ Namespace Westwind.Utilities.Configuration
         End Sub
 
         ''' <summary>
-        ''' By default the file is the section's name plus .xml beside the program.
+        ''' The provider that keeps the section; the configuration class names its file.
         ''' </summary>
-        Protected Overridable Function OnCreateDefaultProvider(sectionName As String, configData As Object) As IConfigurationProvider
-            Return New ConfigurationFileConfigurationProvider(Of AppConfiguration) With {
-                .ConfigurationSection = sectionName,
-                .ConfigurationFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sectionName & ".xml")}
-        End Function
+        Protected MustOverride Function OnCreateDefaultProvider(sectionName As String, configData As Object) As IConfigurationProvider
     End Class
 
     Public Class ConfigurationFileConfigurationProvider(Of T As AppConfiguration)
@@ -74,13 +70,7 @@ Namespace Westwind.Utilities.Configuration
             For Each p In SettingProperties(Config)
                 Dim node = root(p.Name)
                 If node Is Nothing Then Continue For
-                Dim value As Object
-                If p.PropertyType.IsEnum Then
-                    value = [Enum].Parse(p.PropertyType, node.InnerText)
-                Else
-                    value = Convert.ChangeType(node.InnerText, p.PropertyType, CultureInfo.InvariantCulture)
-                End If
-                p.SetValue(Config, value, Nothing)
+                p.SetValue(Config, Convert.ChangeType(node.InnerText, p.PropertyType, CultureInfo.InvariantCulture), Nothing)
             Next
         End Sub
 
