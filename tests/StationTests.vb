@@ -122,6 +122,36 @@ Public Class StationTests
         Assert.True(Showing(f, f.tabScanOrder), "the scanner stays on after a delete")
     End Sub
 
+    ''' <summary>
+    ''' The program in its own process, where a worker thread's exception ends it: the Core away from the
+    ''' start and again after sign-in. Its verbose log tells the pages it enters.
+    ''' </summary>
+    <Fact>
+    Public Sub CoreGoingAway_FaultsTheStation_UntilItSignsInAgain()
+        Dim log = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RenroVo.log")
+        Dim lastPage = Function() If(File.Exists(log), File.ReadAllLines(log), {}).Where(Function(l) l.Contains("OnStateEntry: ")).Select(Function(l) l.Split(" "c).Last()).LastOrDefault()
+        File.Delete(log)
+        StationApp.Configuration.ReaderIPAdrs = "127.0.0.1"
+        StationApp.Configuration.VerboseLoggingEnabled = True
+        StationApp.Configuration.Write()
+        Dim app = Process.Start(New ProcessStartInfo("mono", "RenroVo.exe") With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        Try
+            For Each round In {1, 2}
+                Assert.True(StandIns.WaitFor(Function() lastPage() = "Fault"), "no Fault page")
+                Threading.Thread.Sleep(3000) ' sign-ins fail while the Core is down
+                Assert.False(app.HasExited, "the station died with the Core away")
+                Dim host = CoreServer.CoreService.CreateHost(New CoreServer.CoreService("CoreData.xml"), CoreServer.Program.DefaultAddress)
+                host.Open()
+                Assert.True(StandIns.WaitFor(Function() lastPage() = "OrderLookup"), "did not sign in again")
+                host.Abort()
+            Next
+        Finally
+            If Not app.HasExited Then app.Kill()
+            StationApp.Configuration.VerboseLoggingEnabled = False
+            StationApp.Configuration.Write()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NonSgtinTag_IsCountedInvalid_AndRescanStartsOver()
         Dim f = Online()

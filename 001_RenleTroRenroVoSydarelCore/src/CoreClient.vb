@@ -9,6 +9,17 @@ Public Class CoreClient : Inherits ClientBase(Of ICoreService)
         MyBase.New(endpointConfigurationName)
     End Sub
 
+    ' Under Mono, ClientBase's Close and Abort first build a channel that was never made, and a
+    ' net.tcp channel connects as it is built, so both throw while the Core is down. A client
+    ' still in Created has only its factory to let go.
+    Public Shadows Sub Close()
+        If MyBase.State = CommunicationState.Created Then MyBase.ChannelFactory.Abort() Else MyBase.Close()
+    End Sub
+
+    Public Shadows Sub Abort()
+        If MyBase.State = CommunicationState.Created Then MyBase.ChannelFactory.Abort() Else MyBase.Abort()
+    End Sub
+
     Public Function AuthenticateStation(AK As ActivationToken) As CoreAuthResponse Implements ICoreService.AuthenticateStation
         Return MyBase.Channel.AuthenticateStation(AK)
     End Function
