@@ -1,6 +1,6 @@
 ''' <summary>
 ''' WCF client of the Core server, built from a named endpoint in the configuration file. Every
-''' member forwards straight to the channel; a call on a faulted channel throws.
+''' service member forwards straight to the channel; a call on a faulted channel throws.
 ''' </summary>
 Public Class CoreClient : Inherits ClientBase(Of ICoreService)
     Implements ICoreService
