@@ -20,6 +20,41 @@ Public Class CoreServerTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A station made empty and pointed at the Core by Restart.
+    ''' </summary>
+    <Fact>
+    Public Sub Station_RestartedFromEmpty_SignsIn()
+        Dim c As New CoreClientControl()
+        c.Restart("netTcp_Core", StandIns.ActivationKey)
+        c.Start()
+        Try
+            Assert.True(StandIns.WaitFor(Function() c.IsConnected))
+        Finally
+            c.Shutdown()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A query that fails with the Core away drops the client, and the station signs in again once
+    ''' the Core is back.
+    ''' </summary>
+    <Fact>
+    Public Sub FailedQuery_WhileTheCoreIsAway_SignsInAgainWhenItIsBack()
+        Assert.True(Fx.Station.IsConnected)
+        Fx.StopCore()
+        Dim exists As OrderExistsResponse = Nothing
+        Try
+            Assert.False(Fx.Station.Order_Exists(1D, exists))
+            Assert.Equal(ErrorCode.ServerFault, exists.ErrCode)
+        Finally
+            Fx.StartCore()
+        End Try
+        Assert.True(StandIns.WaitFor(Function() Fx.Station.IsConnected), "did not sign in again")
+        Assert.True(Fx.Station.Order_Exists(1D, exists))
+        Assert.False(exists.IsError)
+    End Sub
+
     <Fact>
     Public Sub Pallet_LookedUp_Logged_Queried_AndDeleted()
         Const Pallet As String = "00374470000000000002"

@@ -55,6 +55,9 @@ Public Class CoreTests
         Assert.Equal(ItemA.GetHexStringFull(), obs.EPCData)
         Assert.Equal(CULng(ItemA.GetGTINString()), obs.GTINVal)
         Assert.Equal("urn:epc:tag:sgtin-96:1.0614141.012345.1", obs.TagAsString)
+        Dim copy = obs.Clone()
+        Assert.Equal(obs.GTINVal, copy.GTINVal)
+        Assert.Equal(obs.TagAsString, copy.TagAsString)
         obs.EPCData = "not an epc"
         Assert.Null(obs.TagId)
         Assert.Equal("not an epc", obs.EPCData)
@@ -88,6 +91,14 @@ Public Class CoreTests
         Dim fault As New CoreResponse(ErrorCode.ServerFault, "")
         Assert.True(fault.IsError)
         Assert.True(fault.IsTxError)
+    End Sub
+
+    <Fact>
+    Public Sub StationRecords_AreNotEqualToNothing()
+        Assert.False(New StationStatus() = Nothing)
+        Assert.True(New StationStatus() <> Nothing)
+        Assert.False(New StationMaster("Station 1", "", "127.0.0.1") = Nothing)
+        Assert.True(New StationMaster() <> Nothing)
     End Sub
 
     <Fact>

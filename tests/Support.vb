@@ -9,13 +9,13 @@ Public Class StandIns
     Implements IDisposable
 
     Public Const ActivationKey As String = "37017090123.(MAC48:001625123456)"
-    Private ReadOnly Host As ServiceHost
+    Public Const Address As String = "net.tcp://localhost:8533/RenroVo/Core"
+    Private Host As ServiceHost
     Private Reader As Process
     Private mStation As CoreClientControl
 
     Public Sub New()
-        Host = CoreServer.CoreService.CreateHost(New CoreServer.CoreService("CoreData.xml"), "net.tcp://localhost:8533/RenroVo/Core")
-        Host.Open()
+        StartCore()
         StartReader()
     End Sub
 
@@ -32,6 +32,18 @@ Public Class StandIns
             Return mStation
         End Get
     End Property
+
+    ''' <summary>
+    ''' The Core stand-in, fresh from its data file, on the tests' endpoint.
+    ''' </summary>
+    Public Sub StartCore()
+        Host = CoreServer.CoreService.CreateHost(New CoreServer.CoreService("CoreData.xml"), Address)
+        Host.Open()
+    End Sub
+
+    Public Sub StopCore()
+        Host.Abort()
+    End Sub
 
     Public Sub StartReader()
         Reader = Process.Start(New ProcessStartInfo("mono", "Reader.exe") With {.UseShellExecute = False,
@@ -79,7 +91,7 @@ Public Class StandIns
     Public Sub Dispose() Implements IDisposable.Dispose
         If mStation IsNot Nothing Then mStation.Shutdown()
         StopReader()
-        Host.Abort()
+        StopCore()
     End Sub
 End Class
 

@@ -29,6 +29,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     Private m_CoreClient As CoreClient
     Private m_AK As ActivationToken
     Private m_AuthRsp As CoreAuthResponse
+    Private ReadOnly m_AuthLock As New Object
     Private m_Token As String
     Private m_ErrCode As ErrorCode
     Private m_ErrMsg As String
@@ -70,6 +71,11 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
 
     Public Sub New()
         MyBase.New()
+        m_AuthEvent = New ManualResetEvent(False)
+        m_StatusEvent = New ManualResetEvent(False)
+        m_StateEvent = New ManualResetEvent(False)
+        m_StnStatus = New StationStatus()
+        m_AK = New ActivationToken()
     End Sub
 
     ''' <summary>
@@ -78,11 +84,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     ''' instance.)
     ''' </summary>
     Public Sub New(EndPointName As String, ActivationKey As String, SoftwareVersion As String)
-        MyBase.New()
-        m_AuthEvent = New ManualResetEvent(False)
-        m_StatusEvent = New ManualResetEvent(False)
-        m_StateEvent = New ManualResetEvent(False)
-        m_StnStatus = New StationStatus()
+        Me.New()
         m_AuthRsp = New CoreAuthResponse(ErrorCode.NotAuthorized, "Not Connected to Core")
         m_EndPointName = EndPointName
         m_AK = New ActivationToken With {.Key = FQA_EncodeString(ActivationKey), .SoftwareVersion = SoftwareVersion}
@@ -165,7 +167,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             If (IsConnected) Then
                 SyncLock m_CoreClient
                     reply = m_CoreClient.LogOrderFulfillment(m_Token, Order)
-                    If (reply.ErrCode = ErrorCode.NotAuthorized) Then
+                    If (reply IsNot Nothing AndAlso reply.ErrCode = ErrorCode.NotAuthorized) Then
                         If (AuthenticateStation()) Then
                             reply = m_CoreClient.LogOrderFulfillment(m_Token, Order)
                         End If
@@ -191,7 +193,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             If (IsConnected) Then
                 SyncLock m_CoreClient
                     reply = m_CoreClient.GetTagInfo(m_Token, TagTID)
-                    If (reply.ErrCode = ErrorCode.NotAuthorized) Then
+                    If (reply IsNot Nothing AndAlso reply.ErrCode = ErrorCode.NotAuthorized) Then
                         If (AuthenticateStation()) Then
                             reply = m_CoreClient.GetTagInfo(m_Token, TagTID)
                         End If
@@ -215,7 +217,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             If (IsConnected) Then
                 SyncLock m_CoreClient
                     reply = m_CoreClient.OrderExists(m_Token, ContainerId)
-                    If (reply.ErrCode = ErrorCode.NotAuthorized) Then
+                    If (reply IsNot Nothing AndAlso reply.ErrCode = ErrorCode.NotAuthorized) Then
                         If (AuthenticateStation()) Then
                             reply = m_CoreClient.OrderExists(m_Token, ContainerId)
                         End If
@@ -239,7 +241,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             If (IsConnected) Then
                 SyncLock m_CoreClient
                     reply = m_CoreClient.OrderDeleted(m_Token, ContainerId)
-                    If (reply.ErrCode = ErrorCode.NotAuthorized) Then
+                    If (reply IsNot Nothing AndAlso reply.ErrCode = ErrorCode.NotAuthorized) Then
                         If (AuthenticateStation()) Then
                             reply = m_CoreClient.OrderDeleted(m_Token, ContainerId)
                         End If
@@ -320,13 +322,15 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
                             ' disconnect.
                             If (swTimer.ElapsedMilliseconds > m_RetryInverval) Then
                                 swTimer.Reset()
+                                Dim PrevErrCode As ErrorCode = If(m_AuthRsp Is Nothing, ErrorCode.NoResponse, m_AuthRsp.ErrCode)
                                 SyncLock m_CoreClient
                                     AuthenticateStation()
                                 End SyncLock
                                 If (m_AuthRsp Is Nothing) Then
                                     swTimer = Stopwatch.StartNew()
                                 Else
-                                    RaiseEvent AuthenticationChanged(Me, m_AuthRsp)
+                                    ' A changed code was already reported by AuthenticateStation.
+                                    If (m_AuthRsp.ErrCode = PrevErrCode) Then RaiseEvent AuthenticationChanged(Me, m_AuthRsp)
                                     If (m_AuthRsp.IsError) Then
                                         ' InvalidStationNumber and any unlisted code keep the
                                         ' previous interval.
@@ -377,7 +381,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     End Sub
 
     Private Function IsAuthenticated() As Boolean
-        SyncLock m_AuthRsp
+        SyncLock m_AuthLock
             ' True only when an authentication reply exists and IsError is False.
             IsAuthenticated = (Not m_AuthRsp Is Nothing AndAlso (Not m_AuthRsp.IsError))
         End SyncLock
@@ -391,7 +395,8 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     ''' <summary>
     ''' Logs off only while authenticated, since m_Token is valid only then. A faulted WCF
     ''' channel throws on Close, so it is aborted instead, and any other failure also ends in
-    ''' Abort. The client reference is cleared in every case.
+    ''' Abort. The client reference is cleared in every case, and m_AuthEvent is set so the worker
+    ''' thread builds a new one.
     ''' </summary>
     Private Sub Reset()
         Try
@@ -411,6 +416,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             m_CoreClient = Nothing
         End Try
         m_Token = Nothing
+        m_AuthEvent.Set()
     End Sub
 
     ''' <summary>
@@ -421,8 +427,9 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     Private Function AuthenticateStation() As Boolean
         Dim rv As Boolean = False
         Try
-            Dim ec As ErrorCode = m_AuthRsp.ErrCode
-            SyncLock m_AuthRsp
+            ' NoResponse stands for the reply not yet stored, as for one that never came.
+            Dim ec As ErrorCode = If(m_AuthRsp Is Nothing, ErrorCode.NoResponse, m_AuthRsp.ErrCode)
+            SyncLock m_AuthLock
                 m_AuthRsp = m_CoreClient.AuthenticateStation(m_AK)
                 rv = (Not m_AuthRsp.IsError)
                 m_Token = m_AuthRsp.AuthToken

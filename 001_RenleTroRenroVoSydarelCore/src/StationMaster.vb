@@ -77,10 +77,11 @@ Public Class StationMaster
 
     ''' <summary>
     ''' CreationDate is not part of equality. With VB's string "=", Nothing and "" compare equal.
-    ''' sc1 must not be Nothing.
+    ''' sc1 must not be Nothing; an sc2 of Nothing is never equal.
     ''' </summary>
     Public Shared Function Compare(ByVal sc1 As StationMaster, ByVal sc2 As StationMaster) As Boolean
 
+        If (sc2 Is Nothing) Then Return False
         Return _
             sc1.Name = sc2.Name And _
             sc1.Description = sc2.Description And _

@@ -55,10 +55,11 @@ Public Class StationStatus
 
     ''' <summary>
     ''' UpTime is part of equality, so two reports of the same flags taken at different moments are
-    ''' not equal. ss1 must not be Nothing.
+    ''' not equal. ss1 must not be Nothing; an ss2 of Nothing is never equal.
     ''' </summary>
     Public Shared Function Compare(ByVal ss1 As StationStatus, ByVal ss2 As StationStatus) As Boolean
 
+        If (ss2 Is Nothing) Then Return False
         Return ss1.UpTime = ss2.UpTime And _
             ss1.IsOnLine = ss2.IsOnLine And _
             ss1.IsEnabled = ss2.IsEnabled And _

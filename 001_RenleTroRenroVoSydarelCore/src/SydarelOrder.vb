@@ -83,11 +83,11 @@
     End Function
 
     ''' <summary>
-    ''' True whenever any item is not picked complete.
+    ''' True when any item is scanned fewer times than its pick quantity. Over-scans do not count.
     ''' </summary>
     Public Function IsShort() As Boolean
 
-        Return Not IsComplete()
+        Return ItemList.Exists(Function(pli) pli.IsShort)
 
     End Function
 

@@ -9,10 +9,6 @@ Imports System.Runtime.Serialization
 <Serializable>
 <DataContract>
 Public Class TagInfo
-	''' <summary>
-	''' Has no ToString override, so TagInfoResponse.ToString prints only the type name for each
-	''' tag.
-	''' </summary>
 	<DataMember()> Public Property TagTID As String
 	<DataMember()> Public Property ScanDate As DateTime
 	<DataMember()> Public Property CustOrderNumber As Decimal
@@ -35,6 +31,10 @@ Public Class TagInfo
 	<DataMember()> Public Property RFIDFLAG() As Char
 	<DataMember()> Public Property RFSTATUS() As Char
 	<DataMember()> Public Property RFUPC As String
+
+	Public Overrides Function ToString() As String
+		Return String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}", TagTID, ScanDate, CustOrderNumber, PickListNumber, ItemNumber, EPCData, StationName)
+	End Function
 
 End Class
 

@@ -225,9 +225,10 @@ Public Class TagObservation
         Dim tagObsClone As TagObservation = New TagObservation
         tagObsClone.IdentKey = IdentKey
         tagObsClone.Timestamp = Timestamp
-        ' This copies the field, not EPCData, so no parse runs and the clone's TagId stays
-        ' Nothing. Its TagAsString then returns the stored text.
+        ' This copies the fields, not EPCData, so no parse runs and the clone shares the parsed
+        ' tag, if any.
         tagObsClone.mEPCData = mEPCData
+        tagObsClone.mTagId = mTagId
         tagObsClone.TagTID = TagTID
         tagObsClone.StationName = StationName
         tagObsClone.ReaderId = ReaderId
