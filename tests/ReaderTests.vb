@@ -79,6 +79,28 @@ Public Class ReaderTests
         Assert.True(StandIns.WaitFor(Function() Count(TidB) = 1, 30))
     End Sub
 
+    ''' <summary>
+    ''' The reader lost while reading, as the station's Fault page meets it: the disable asked for
+    ''' meanwhile is not taken as done before the reader is back, and then it holds.
+    ''' </summary>
+    <Fact>
+    Public Sub DisableAskedWhileTheReaderIsAway_HoldsWhenItIsBack()
+        Ctl.DisableRead()
+        Ctl.EnableRead(LLRPControl.InventoryFilterType.ClearFilter)
+        Assert.True(StandIns.WaitFor(Function() Not Ctl.IsIdle))
+        Fx.StopReader()
+        Dim waited = StandIns.WaitFor(Function() Not Ctl.IsConnected, 30)
+        Dim answered = Ctl.DisableReadWithWait(500)
+        Threading.Thread.Sleep(3000) ' reconnects fail meanwhile
+        Fx.StartReader()
+        Assert.True(waited)
+        Assert.False(answered)
+        Fx.Feed("1 " & TagA & " " & TidA)
+        Assert.True(StandIns.WaitFor(Function() Ctl.IsConnected AndAlso Ctl.IsIdle, 30))
+        Threading.Thread.Sleep(1500)
+        Assert.Equal(0, Count(TidA))
+    End Sub
+
     <Fact>
     Public Sub AntennaAndModeSettings_AreKeptPerAntenna()
         Ctl.SetAntennaConfiguration(2, False, 25.5, -60)

@@ -152,6 +152,43 @@ Public Class StationTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A Core that sends a pallet's reply without its order record.
+    ''' </summary>
+    <ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single, ConcurrencyMode:=ConcurrencyMode.Multiple)>
+    Public Class OrderlessCore
+        Inherits CoreServer.CoreService
+        Implements ICoreService
+
+        Public Sub New()
+            MyBase.New("CoreData.xml")
+        End Sub
+
+        Public Shadows Function GetOrderInformation(Token As String, OrderNumber As String) As CoreOrderResponse Implements ICoreService.GetOrderInformation
+            Dim reply = MyBase.GetOrderInformation(Token, OrderNumber)
+            reply.Order = Nothing
+            Return reply
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub PalletWithoutOrderRecord_CountsItsTagsUnderThePalletId()
+        Fx.StopCore()
+        Dim host = CoreServer.CoreService.CreateHost(New OrderlessCore(), StandIns.Address)
+        host.Open()
+        Try
+            Dim f = Online()
+            Scan(Pallet1)
+            Assert.True(Showing(f, f.tabScanOrder))
+            Assert.Equal("Order #: " & Pallet1, UI.Run(Function() f.lblOrderNumber.Text))
+            Fx.Feed("1 303400C0E461A84000000001 E2801105200074CF0B2F0001")
+            Assert.True(UI.WaitFor(Function() f.lblScannedQty.Text = "Scanned Qty: 1"))
+        Finally
+            host.Abort()
+            Fx.StartCore()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NonSgtinTag_IsCountedInvalid_AndRescanStartsOver()
         Dim f = Online()

@@ -77,6 +77,7 @@ Friend Class LauncherApplication
             Me.MainForm = New RenroVo.Sydarel.OrderCheck.frmMain
         Catch ex As Exception
             Windows.Forms.MessageBox.Show("Error while creating main app form: " & ex.Message & If(ex.InnerException IsNot Nothing, ex.InnerException.Message, ""))
+            Throw
         End Try
     End Sub
 

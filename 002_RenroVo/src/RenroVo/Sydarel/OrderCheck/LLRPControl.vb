@@ -412,22 +412,27 @@ Public Class LLRPControl
     End Sub
 
     Public Sub ClearAntennaConfiguration()
-        mAntennaConfig.Clear()
+        ' The worker thread reads the table while it builds the ROSpec, so changes take its lock.
+        SyncLock mAntennaConfig
+            mAntennaConfig.Clear()
+        End SyncLock
     End Sub
     Public Function IsValidAntennaId(ByVal AntennaId As Integer) As Boolean
         Return ((AntennaId >= 1) AndAlso (AntennaId <= mNumAntennas))
     End Function
 
     Public Sub SetAntennaConfiguration(ByVal AntennaId As Integer, ByVal Enabled As Boolean, ByVal TxPower_dBm As Double, ByVal RxSensitivity_dBm As Integer)
-        If (mAntennaConfig.ContainsKey(AntennaId)) Then
-            mAntennaConfig(AntennaId).Enabled = Enabled
-            mAntennaConfig(AntennaId).TxPower_dBm = TxPower_dBm
-            mAntennaConfig(AntennaId).RxSensitivity_dBm = RxSensitivity_dBm
-        Else
-            ' A new antenna starts with Active False. Settings are only stored here; they reach
-            ' the reader after ChangeAntennaConfig queues a rebuild.
-            mAntennaConfig.Add(AntennaId, New AntennaControl(Enabled, False, TxPower_dBm, RxSensitivity_dBm))
-        End If
+        SyncLock mAntennaConfig
+            If (mAntennaConfig.ContainsKey(AntennaId)) Then
+                mAntennaConfig(AntennaId).Enabled = Enabled
+                mAntennaConfig(AntennaId).TxPower_dBm = TxPower_dBm
+                mAntennaConfig(AntennaId).RxSensitivity_dBm = RxSensitivity_dBm
+            Else
+                ' A new antenna starts with Active False. Settings are only stored here; they reach
+                ' the reader after ChangeAntennaConfig queues a rebuild.
+                mAntennaConfig.Add(AntennaId, New AntennaControl(Enabled, False, TxPower_dBm, RxSensitivity_dBm))
+            End If
+        End SyncLock
     End Sub
     Public Function GetAntennaTxPower(ByVal AntennaId As Integer) As Double
         If (mAntennaConfig.ContainsKey(AntennaId)) Then
@@ -468,6 +473,8 @@ Public Class LLRPControl
     End Sub
     Public Function DisableReadWithWait(Optional ByVal Timeout_ms As Integer = 1500) As Boolean
         Dim result As Boolean = False
+        ' A signal left by an earlier DisableRead that nobody waited for is cleared first.
+        mReadDisabled.Reset()
         DisableRead()
         ' True means the worker processed the DisableRead, whether or not the delete succeeded.
         ' While disconnected, commands are not processed, so this waits the full timeout and
@@ -523,8 +530,9 @@ Public Class LLRPControl
                     k = 0
                     ' Commands are drained completely before any tag report, so an EnableRead or
                     ' DisableRead queued behind a backlog of reports takes effect before those
-                    ' reports are filtered by state.
-                    Do While (Not mCommandQueue.IsEmpty)
+                    ' reports are filtered by state. A command that faults the connection leaves
+                    ' the rest for the reconnect.
+                    Do While (IsConnected AndAlso Not mCommandQueue.IsEmpty)
                         ProcessCommand(mCommandQueue.Dequeue())
                     Loop
                     ' At most 101 reports are handled per pass (k runs 0 to 100), so queued
@@ -641,11 +649,11 @@ Public Class LLRPControl
                     ' Faulted always tears down the comm object, so IsConnected becomes false and
                     ' ThreadMain goes back to TryConnection on the next pass.
                     OnDisconnect()
-                    If (mReadEnabled) Then
-                        ' Each entry into Faulted queues another EnableRead while reading is
-                        ' wanted. Commands run only when connected, so these wait for the
-                        ' reconnect. HandleEnableRead deletes all specs first, so repeats rebuild
-                        ' the same ROSpec instead of stacking.
+                    If (mReadEnabled AndAlso mCommandQueue.IsEmpty) Then
+                        ' An entry into Faulted queues an EnableRead while reading is wanted and
+                        ' no command waits. Commands run only when connected, so it waits for the
+                        ' reconnect; the failed reconnects queue no more, and a command queued
+                        ' meanwhile, such as a DisableRead, runs after it and has the last word.
                         mCommandQueue.Enqueue(New CtrlEvent(CtrlEventId.EnableRead))
                     End If
 
@@ -703,7 +711,8 @@ Public Class LLRPControl
             RaiseEvent ConnectionStatusChanged(True)
             If (mReadEnabled) Then
                 ' Entering Running does not start an inventory by itself. The ROSpec is added and
-                ' enabled by the EnableRead command that the earlier Faulted entry queued.
+                ' enabled by the EnableRead command that the earlier Faulted entry queued, unless a
+                ' command already waited there.
                 ChangeState(CtrlState.Running)
             Else
                 ChangeState(CtrlState.Idle)
@@ -1042,12 +1051,14 @@ Public Class LLRPControl
         Dim InventoryParameterSpec As RFID.EPCglobal.LLRP.InventoryParameterSpec = New RFID.EPCglobal.LLRP.InventoryParameterSpec(1, RFID.EPCglobal.LLRP.AirProtocols.EPCGlobalClass1Gen2)
         ' Only antennas marked Enabled take part. Keys are antenna ids starting at 1, and all
         ' antennas share the one C1G2IC object.
-        For Each Antenna As KeyValuePair(Of Integer, AntennaControl) In mAntennaConfig
-            If (Antenna.Value.Enabled) Then
-                AISpec.AntennaIDs.Add(CType(Antenna.Key, UInt16))
-                InventoryParameterSpec.SubParameters.Add(BuildAntennaConfiguration(CType(Antenna.Key, UInt16), Antenna.Value.TxPower_dBm, Antenna.Value.RxSensitivity_dBm, C1G2IC))
-            End If
-        Next
+        SyncLock mAntennaConfig
+            For Each Antenna As KeyValuePair(Of Integer, AntennaControl) In mAntennaConfig
+                If (Antenna.Value.Enabled) Then
+                    AISpec.AntennaIDs.Add(CType(Antenna.Key, UInt16))
+                    InventoryParameterSpec.SubParameters.Add(BuildAntennaConfiguration(CType(Antenna.Key, UInt16), Antenna.Value.TxPower_dBm, Antenna.Value.RxSensitivity_dBm, C1G2IC))
+                End If
+            Next
+        End SyncLock
         AISpec.SubParameters.Add(AISpecStopTrigger)
         AISpec.SubParameters.Add(InventoryParameterSpec)
 
@@ -1219,8 +1230,8 @@ Public Class LLRPControl
         ' The ROSpec delete is the only thing that decides whether the disable succeeded.
         Dim result As Boolean = DeleteAllSpecs()
         ' Signalled even when the delete failed, so DisableReadWithWait returns promptly. As an
-        ' AutoResetEvent, a signal that nobody waits for stays set and satisfies the next wait at
-        ' once.
+        ' AutoResetEvent, a signal that nobody waits for stays set until DisableReadWithWait clears
+        ' it.
         mReadDisabled.Set()
         Return result
     End Function

@@ -564,9 +564,10 @@ Public Class frmMain
                             dgvCartContents.Rows.Clear()
                             Dim OrderNumber As String = String.Empty
                             ' When the core returns no order object, the scanned ID is shown as
-                            ' the order number.
+                            ' the order number, and an empty order under it takes the tags.
                             If CurrentOrder Is Nothing Then
                                 OrderNumber = data
+                                CurrentOrder = New SydarelOrder With {.OrderNumber = data}
                             Else
                                 OrderNumber = CurrentOrder.OrderNumber
                             End If
