@@ -30,7 +30,7 @@ sleep 2
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :99 -screen 0 1920x1080x24 > /dev/null 2>&1 &
   export DISPLAY=:99
-  sleep 1
+  for _ in $(seq 50); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 0.2; done
   echo "No display: the station runs on Xvfb display :99 (screenshot: DISPLAY=:99 import -window root shot.png)"
 fi
 cd 002_RenroVo/src/bin/Debug/net48 && mono RenroVo.exe
