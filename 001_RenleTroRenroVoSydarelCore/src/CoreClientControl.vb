@@ -24,7 +24,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     ''' </summary>
     Private Const INVALID_AK_RETRY_INTERVAL As Integer = 24 * 60 * 1000
 
-    Private m_RetryInverval As Integer
+    Private m_RetryInterval As Integer
     Private m_EndPointName As String
     Private m_CoreClient As CoreClient
     Private m_AK As ActivationToken
@@ -46,7 +46,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     ''' Returns the Base64 of the UTF-8 bytes, e.g. "AB" gives "QUI=". On any failure it logs
     ''' and returns Nothing.
     ''' </summary>
-    Private Function FQA_EncodeString(m As String) As String
+    Private Function EncodeString(m As String) As String
         Dim bs() As Byte
         Dim rv As String
         rv = Nothing
@@ -56,7 +56,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.WARNING, "Failed to encode string '{0}' - '{1}'", m, ex.Message)
         End Try
-        FQA_EncodeString = rv
+        EncodeString = rv
     End Function
 
     ''' <summary>
@@ -65,7 +65,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
     ''' </summary>
     Public Sub Restart(EndPointName As String, SerialNumber As String)
         m_EndPointName = EndPointName
-        m_AK.Key = FQA_EncodeString(SerialNumber)
+        m_AK.Key = EncodeString(SerialNumber)
         m_AuthEvent.Set()
     End Sub
 
@@ -87,7 +87,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
         Me.New()
         m_AuthRsp = New CoreAuthResponse(ErrorCode.NotAuthorized, "Not Connected to Core")
         m_EndPointName = EndPointName
-        m_AK = New ActivationToken With {.Key = FQA_EncodeString(ActivationKey), .SoftwareVersion = SoftwareVersion}
+        m_AK = New ActivationToken With {.Key = EncodeString(ActivationKey), .SoftwareVersion = SoftwareVersion}
         m_CoreClient = New CoreClient(EndPointName)
     End Sub
 
@@ -133,8 +133,6 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
         Try
             If (IsConnected) Then
                 SyncLock m_CoreClient
-                    Dim st As New StationStatus
-
                     reply = m_CoreClient.GetOrderInformation(m_Token, OrderNumber)
                     If (reply Is Nothing) Then
                         reply = New CoreOrderResponse(ErrorCode.ContainerDoesNotExist, "Empty Reply From Core")
@@ -292,7 +290,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
             dueTime = DEFAULT_RETRY_INTERVAL
             swTimer = New Stopwatch
             ' 1 ms, so the first authentication attempt happens on the first pass.
-            m_RetryInverval = 1
+            m_RetryInterval = 1
             swTimer.Start()
             Do
                 Try
@@ -320,7 +318,7 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
                             ' swTimer.Reset stops the clock. On failure it is restarted below;
                             ' on success it stays stopped until WaitAuth restarts it after a
                             ' disconnect.
-                            If (swTimer.ElapsedMilliseconds > m_RetryInverval) Then
+                            If (swTimer.ElapsedMilliseconds > m_RetryInterval) Then
                                 swTimer.Reset()
                                 Dim PrevErrCode As ErrorCode = If(m_AuthRsp Is Nothing, ErrorCode.NoResponse, m_AuthRsp.ErrCode)
                                 SyncLock m_CoreClient
@@ -336,13 +334,13 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
                                         ' previous interval.
                                         Select Case m_AuthRsp.ErrCode
                                             Case ErrorCode.NotAuthorized
-                                                m_RetryInverval = UNAUTHORIZED_RETRY_INTERVAL
+                                                m_RetryInterval = UNAUTHORIZED_RETRY_INTERVAL
                                             Case ErrorCode.InvalidActivationKey
-                                                m_RetryInverval = INVALID_AK_RETRY_INTERVAL
+                                                m_RetryInterval = INVALID_AK_RETRY_INTERVAL
                                             Case ErrorCode.DatabaseError
-                                                m_RetryInverval = DEFAULT_RETRY_INTERVAL
+                                                m_RetryInterval = DEFAULT_RETRY_INTERVAL
                                             Case ErrorCode.ServerFault
-                                                m_RetryInverval = DEFAULT_RETRY_INTERVAL
+                                                m_RetryInterval = DEFAULT_RETRY_INTERVAL
                                             Case ErrorCode.InvalidStationNumber
                                         End Select
                                         swTimer = Stopwatch.StartNew()
@@ -364,9 +362,9 @@ Public Class CoreClientControl : Inherits RenleTro.Threading.ThreadManager
                             dueTime = POLLING_INTERVAL
                         End If
 
-                        ' 258 is WaitHandle.WaitTimeout. Only a full quiet wait triggers the
-                        ' periodic status push; a signaled event just starts the next pass.
-                        SendResult = (WaitHandle.WaitAny(Events, dueTime, False) = 258)
+                        ' Only a full quiet wait triggers the periodic status push; a signaled
+                        ' event just starts the next pass.
+                        SendResult = (WaitHandle.WaitAny(Events, dueTime, False) = WaitHandle.WaitTimeout)
                         If (SendResult AndAlso IsConnected) Then
                             UpdateStationStatus()
                         End If

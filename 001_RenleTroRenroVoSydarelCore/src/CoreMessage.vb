@@ -56,8 +56,9 @@ Public MustInherit Class CoreMessage
 
     Public ReadOnly Property IsTxError() As Boolean
         Get
-            ' Only codes of 13 or higher count here. Lower nonzero codes still set IsError.
-            Return (ErrCode >= 13)
+            ' Only DatabaseError and the codes above it count here. Lower nonzero codes still
+            ' set IsError.
+            Return (ErrCode >= ErrorCode.DatabaseError)
         End Get
     End Property
 

@@ -139,17 +139,17 @@
 
     Public Overrides Function ToString() As String
 
-        Dim OuputStr As String = String.Format("OrderNumber: {0}, PickListNumber: {1} PickDate: {2}, CustomerNumber: {3}, CustomerName: {4}", OrderNumber, PickListNumber, PickDate, CustomerNumber, CustomerName)
+        Dim OutputStr As String = String.Format("OrderNumber: {0}, PickListNumber: {1} PickDate: {2}, CustomerNumber: {3}, CustomerName: {4}", OrderNumber, PickListNumber, PickDate, CustomerNumber, CustomerName)
 
         ' ItemList can be Nothing after deserialization, because the serializer does not run the
         ' constructor.
         If Me.ItemList IsNot Nothing Then
-            OuputStr &= String.Format(", ItemCount: {0}", ItemList.Count)
+            OutputStr &= String.Format(", ItemCount: {0}", ItemList.Count)
         Else
-            OuputStr &= ""
+            OutputStr &= ""
         End If
 
-        Return OuputStr
+        Return OutputStr
 
     End Function
 
