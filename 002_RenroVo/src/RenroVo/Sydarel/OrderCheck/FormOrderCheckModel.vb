@@ -16,7 +16,7 @@ Public Class AntennaConfig
     Public RxSensitivity_dBm As Integer
     Public Enabled As Boolean
 End Class
-Public Class Tagmanager
+Public Class TagManager
     Inherits SortedDictionary(Of String, TagRecord)
 
     Public Sub New()
@@ -43,10 +43,9 @@ Public Class Tagmanager
 End Class
 Public Class TagRecord
     ''' <summary>
-    ''' The value is in milliseconds, not seconds: a tag last seen 2600 ms ago is expired, one seen
-    ''' 2400 ms ago is not.
+    ''' A tag last seen 2600 ms ago is expired, one seen 2400 ms ago is not.
     ''' </summary>
-    Private Const SECONDS_TO_KEEP_TAG = 2500
+    Private Const MILLISECONDS_TO_KEEP_TAG = 2500
     Public Enum TagStatus
         None
         ReadAssociate
@@ -60,7 +59,7 @@ Public Class TagRecord
 
     Public ReadOnly Property IsExpired As Boolean
         Get
-            Return Now.Subtract(_LastSeen).TotalMilliseconds > SECONDS_TO_KEEP_TAG
+            Return Now.Subtract(_LastSeen).TotalMilliseconds > MILLISECONDS_TO_KEEP_TAG
         End Get
     End Property
     Sub Update(NewStatus As TagStatus)

@@ -344,7 +344,7 @@ Public Class LLRPControl
             End Select
         End Get
     End Property
-    Public ReadOnly Property ModeName As String
+    Public ReadOnly Property ModelName As String
         Get
             Select Case mModelNameCode
                 Case 0
@@ -916,11 +916,8 @@ Public Class LLRPControl
 
         'In this section we set the air protocol config settings, the default for most settings is acceptable here
         Dim c1g2ic As RFID.EPCglobal.LLRP.C1G2InventoryCommand = New RFID.EPCglobal.LLRP.C1G2InventoryCommand(False)
-        ' The 1000 is in the same argument position that BuildROSpec fills with Config.ReaderMode,
-        ' and equals RFIDModeIdentifier.AutoSet. The 1 passed to C1G2SingulationControl sits where
-        ' BuildROSpec passes Config.Session.
-        c1g2ic.SubParameters.Add(New RFID.EPCglobal.LLRP.C1G2RFControl(1000, 0))
-        c1g2ic.SubParameters.Add(New RFID.EPCglobal.LLRP.C1G2SingulationControl(1, 36, 0))
+        c1g2ic.SubParameters.Add(New RFID.EPCglobal.LLRP.C1G2RFControl(RFIDMode.RFIDModeIdentifier.AutoSet, 0))
+        c1g2ic.SubParameters.Add(New RFID.EPCglobal.LLRP.C1G2SingulationControl(RFIDMode.RFIDSession.Session1, 36, 0))
         c1g2ic.SubParameters.Add(New RFID.Impinj.LLRP.ImpinjInventorySearchMode(RFID.Impinj.LLRP.ImpinjInventorySearchType.dual_target))
         antconfig.AirProtocolInventoryCommandSettings.Add(c1g2ic)
 
