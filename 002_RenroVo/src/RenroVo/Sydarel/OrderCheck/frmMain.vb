@@ -67,7 +67,7 @@ Public Class frmMain
         Try
             ' This loads the skin by forcing the parent automation element's creation.
             '   Otherwise, the sub forms do not get the skin applied to them.
-            Dim i As AutomationElement = AutomationElement.FromHandle(Me.Handle)
+            AutomationElement.FromHandle(Me.Handle)
             ' set the logging level
             SetLoggingLevel()
             ' Shows the status of the RFID engine
@@ -782,16 +782,16 @@ Public Class frmMain
         ' add all the tags with this one time
         For Each t In tags
             ' handle the tag
-            Dim Tag283 As SGTIN96 = Nothing
+            Dim SGTIN96Tag As SGTIN96 = Nothing
             Dim GTIN As String = String.Empty
             Try
-                ' If the conversion to SGTIN96 throws, Tag283 stays Nothing and the tag is treated
-                ' as the wrong type.
-                Tag283 = t.EPCTag
+                ' If the conversion to SGTIN96 throws, SGTIN96Tag stays Nothing and the tag is
+                ' treated as the wrong type.
+                SGTIN96Tag = t.EPCTag
             Catch
                 AppLogger.LogMsg(LogLevel.Note, "Tag EPC {0} did not parse as a type 96 tag: {1}", t.EPCTag.GetHexStringFull, t.SerializedTIDString)
             End Try
-            If Tag283 Is Nothing Then
+            If SGTIN96Tag Is Nothing Then
                 BigMessageBox.Show(
                                "It is requried that every tag passed through this check point has an SGTIN-96 tag applied to it.  The tag that was read in is not an SGTIN-96 tag and was rejected.  This must be corrected to proceed.",
                                "Incorrect Tag Type",
@@ -799,7 +799,7 @@ Public Class frmMain
                                MessageBoxIcon.Error,
                                MessageBoxDefaultButton.Button1)
             Else
-                GTIN = Tag283.ItemReference.ToString
+                GTIN = SGTIN96Tag.ItemReference.ToString
                 AppLogger.LogMsg(LogLevel.Note, "Tag EPC {0} is GTIN {1}", t.EPCTag.GetHexStringFull, GTIN)
             End If
 
@@ -976,14 +976,14 @@ Public Class frmMain
     End Sub
     ' Barcode scanner status
     Private Sub SetStatusBarcode()
-        Dim bValue As Boolean = False
+        Dim connected As Boolean = False
         If BarcodeEngine IsNot Nothing Then
-            bValue = (BarcodeEngine.NumberOfConnectedScanners > 0)
+            connected = (BarcodeEngine.NumberOfConnectedScanners > 0)
         End If
-        Dim msg = String.Format("Barcode Reader {0}", If(bValue, "Online", "Offline"))
+        Dim msg = String.Format("Barcode Reader {0}", If(connected, "Online", "Offline"))
         bsiBarcodeStatus.Caption = msg
-        bsiBarcodeStatus.ItemAppearance.Normal.ForeColor = If(bValue, Drawing.Color.White, Drawing.Color.White)
-        bsiBarcodeStatus.ItemAppearance.Normal.BackColor = If(bValue, Drawing.Color.Green, Drawing.Color.Red)
+        bsiBarcodeStatus.ItemAppearance.Normal.ForeColor = If(connected, Drawing.Color.White, Drawing.Color.White)
+        bsiBarcodeStatus.ItemAppearance.Normal.BackColor = If(connected, Drawing.Color.Green, Drawing.Color.Red)
     End Sub
     ' Display the current time on the form
     Private Sub SetCurrentTime()
@@ -1058,10 +1058,6 @@ Public Class frmMain
     End Sub
 
     Private Sub btnCompleteScan_Click(sender As System.Object, e As System.EventArgs) Handles btnCompleteScan.Click
-        If CurrentPalletGroup.HasChanged Then
-            Dim isComplete As Boolean = CurrentPalletGroup.IsComplete
-        End If
-
         ' Entering VerifyPick through ChangeState stops the reader in OnStateExit, so no tag can
         ' be added after Complete.
         ChangeState(RunState.VerifyPick)
@@ -1074,7 +1070,7 @@ Public Class frmMain
         Me.Close()
     End Sub
 
-    Private Sub btnPFResume_Click(sender As System.Object, e As System.EventArgs) Handles btnResumeScan.Click
+    Private Sub btnResumeScan_Click(sender As System.Object, e As System.EventArgs) Handles btnResumeScan.Click
         ' Resuming from pause re-enters ScanOrder with FilterNoClear, so the counts are kept.
         ChangeState(RunState.ScanOrder)
     End Sub
