@@ -86,9 +86,7 @@ Public Class StationInfo
 
     Public Overrides Function ToString() As String
 
-        Dim tmpString = String.Format("Name: {0} [{1}], IsOnLine: {2}, LastTxTime: {3}, LastTransaction: {4}, LoggedOn: {5}, LoggedOff: {6}", Name, IPAddress, IsOnLine.ToString(), LastTxTime.ToString(), LastTransaction, LoggedOn.ToString(), LoggedOff.ToString())
-
-        Return tmpString
+        Return String.Format("Name: {0} [{1}], IsOnLine: {2}, LastTxTime: {3}, LastTransaction: {4}, LoggedOn: {5}, LoggedOff: {6}", Name, IPAddress, IsOnLine.ToString(), LastTxTime.ToString(), LastTransaction, LoggedOn.ToString(), LoggedOff.ToString())
 
     End Function
 

@@ -1116,7 +1116,7 @@ Public Class LLRPControl
                     TrueTID = Nothing
                     RSSI = 0
                     For Each param In trd.SubParameters
-                        Select Case (CType(param.Type, RFID.EPCglobal.LLRP.ParameterType))
+                        Select Case (param.Type)
                             Case RFID.EPCglobal.LLRP.ParameterType.C001_AntennaID
                                 AntNum = CType(param, RFID.EPCglobal.LLRP.AntennaID).AntennaID
                             Case RFID.EPCglobal.LLRP.ParameterType.C006_PeakRSSI
